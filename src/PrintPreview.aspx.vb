@@ -16,6 +16,7 @@ Imports System.Web.UI.WebControls.WebControl
 
 Partial Class EMR_PrintPreview
     Inherits System.Web.UI.Page
+    Implements IRequiresSessionState
 
 #Region " Designer "
 
@@ -111,6 +112,10 @@ Partial Class EMR_PrintPreview
 
         If Not IsPostBack Then
             Dim dtHos As New DataTable
+            dtHos = _HospitalBll.RetrieveAsDt()
+            _HosName = dtHos.Rows(0)("HospitalName").ToString()
+            _HosAddress = String.Join("<br>", From column In {"HospitalAddress1", "HospitalAddress2", "HospitalAddress3", "HospitalAddress4"} Let line = dtHos.Rows(0)(column).ToString() Where line <> "" Select line)
+            _HosPhoneNum = dtHos.Rows(0)("HospitalPhone").ToString() : _HosEmail = dtHos.Rows(0)("HospitalEmail").ToString()
             Dim _genFun As New GenFunction
             _HospitalDto = _HospitalBll.Retrieve(_Criteria).ElementAtOrDefault(0)
             decimalCount = Convert.ToDecimal(_HospitalDto.HospitalDecimal)

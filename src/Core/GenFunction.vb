@@ -1,0 +1,56 @@
+Imports System.Configuration
+Imports System.Globalization
+Imports System.IO
+Imports System.Web
+Imports System.Web.UI
+
+Namespace Cylaza.Sysatro.CAS.Core
+
+    ''' <summary>The helpers that the pages share: session, letterhead, dates, log and script.</summary>
+    Public Class GenFunction
+
+        ''' <summary>Sends a visitor who has not signed in to the sign-in page, which brings them back.</summary>
+        Public Sub CheckSession()
+            Dim context = HttpContext.Current
+            If context.Session("UserCode") Is Nothing Then
+                context.Response.Redirect(VirtualPathUtility.ToAbsolute(ConfigurationManager.AppSettings("LoginUrl")) &
+                                          "?ReturnUrl=" & HttpUtility.UrlEncode(context.Request.RawUrl))
+            End If
+        End Sub
+
+        ''' <summary>Fills the letterhead of a template from the hospital record: that of hoCode, or the first when it is "".</summary>
+        Public Function HospitalInformation(ByRef strData As String, ByVal hoCode As String) As Boolean
+            Dim dtHospital = New Domain.HospitalBLL().RetrieveAsDt()
+            Dim rows = dtHospital.Select(If(hoCode = "", "", "[HO_CODE]='" & hoCode.Replace("'", "''") & "'"))
+            If rows.Length = 0 Then Return False
+            Dim address = String.Join("<br/>", New String() {rows(0)("HospitalAddress1").ToString, rows(0)("HospitalAddress2").ToString,
+                                                             rows(0)("HospitalAddress3").ToString, rows(0)("HospitalAddress4").ToString}.Where(Function(line) line <> ""))
+            strData = strData.Replace("[HosName]", rows(0)("HospitalName").ToString).Replace("[HosAddress]", address)
+            strData = strData.Replace("[HosPhone]", rows(0)("HospitalPhone").ToString).Replace("[HosEmail]", rows(0)("HospitalEmail").ToString)
+            Return True
+        End Function
+
+        Public Function GetDateString(ByVal value As Date, ByVal format As String) As String
+            Return value.ToString(format, CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>True, with the date, when the text is a date in the format given; False otherwise.</summary>
+        Public Function ConvertToDate(ByVal text As String, ByRef value As Date, ByVal format As String) As Boolean
+            Return Date.TryParseExact(text, format, CultureInfo.InvariantCulture, DateTimeStyles.None, value)
+        End Function
+
+        ''' <summary>Appends the message and the exception to ErrorLog.txt in the data folder.</summary>
+        Public Sub AddToLogFile(ByVal message As String, ByVal ex As Exception, ByVal userCode As String, ByVal formName As String)
+            File.AppendAllText(Path.Combine(DataAccess.DataDirectory, "ErrorLog.txt"),
+                               String.Join(" | ", Date.Now.ToString("yyyy-MM-dd HH:mm:ss"), userCode, formName, message) & Environment.NewLine &
+                               If(ex Is Nothing, "", ex.ToString() & Environment.NewLine))
+        End Sub
+
+        ''' <summary>Registers the script to run when the page has loaded.</summary>
+        Public Sub RunScript(ByVal page As Page, ByVal script As String, ByVal addScriptTags As Boolean)
+            ScriptManager.RegisterStartupScript(page, page.GetType(), Guid.NewGuid().ToString(), script, addScriptTags)
+        End Sub
+
+    End Class
+
+End Namespace
