@@ -36,38 +36,88 @@ Namespace Cylaza.Sysatro.CAS.Domain
             Return GetPendingClaims(hoCode, "", "", fromDate, toDate, ptNo, ipNo, billNo, inPatient, outPatient, pharmacy, others, billStatus, policyNo, batchNo, custCode, doctorCode)
         End Function
 
+        ''' <summary>The pre-approval requests made in the range, of the status, insurance company and TPA given.</summary>
         Public Function GetPreapprovalRequestList(ByVal fromDate As Date, ByVal toDate As Date, ByVal status As String, ByVal insCode As String, ByVal tpaCode As String,
                                                   ByVal ptNo As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT CASE WHEN PRE.PRE_EXTENDED = 1 THEN 'Extended' ELSE '' END AS exstatus, PRE.PT_NO AS patientno, " &
+                                           "PATIENT.PTC_PTNAME AS patientname, TPA.TPA_NAME AS tpa, INSURANCE.INC_DESC AS insurance, PRE.PRE_POLICYNAME AS PolicyName, " &
+                                           "PRE.PRE_POLICYNO AS PolicyNo, strftime('%d/%m/%Y', PRE.PRE_DATE) AS ReqDate, PRE.PRE_AMOUNT AS PreReqAmt, PRE.PRE_STATUS AS status " &
+                                           "FROM INS_PREAPPROVAL PRE JOIN PATIENT ON PATIENT.PT_NO = PRE.PT_NO LEFT JOIN TPA ON TPA.TPA_CODE = PRE.TPA_CODE " &
+                                           "LEFT JOIN INSURANCE ON INSURANCE.INC_CODE = PRE.INC_CODE WHERE PRE.PRE_DATE BETWEEN @p0 AND @p1 " &
+                                           "AND (@p2 IN ('', 'All', 'ALL') OR PRE.PRE_STATUS = @p2) AND (@p3 IN ('', 'All', 'ALL') OR PRE.INC_CODE = @p3) " &
+                                           "AND (@p4 IN ('', 'All', 'ALL') OR PRE.TPA_CODE = @p4) ORDER BY PRE.PRE_DATE, PRE.PRE_SLNO",
+                                           SqlDate(fromDate), SqlDate(toDate), If(status, ""), If(insCode, ""), If(tpaCode, ""))
         End Function
 
+        ''' <summary>The procedure requests made in the range, of the TPA, insurance company and patient given.</summary>
         Public Function GetProcedureRequests(ByVal fromDate As Date, ByVal toDate As Date, ByVal status As String, ByVal mode As String, ByVal tpaCode As String,
                                              ByVal insCode As String, ByVal ptNo As String, ByVal doctorCode As String, ByVal encounterType As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT REQ.INC_SLNO, REQ.INS_POLICYNO, REQ.PT_NO AS PatientNo, PATIENT.PTC_PTNAME, TPA.TPA_NAME, INSURANCE.INC_DESC, " &
+                                           "strftime('%d/%m/%Y', REQ.INS_DATE) AS INS_DATE, REQ.INC_CLOSE FROM INS_PROCREQUEST REQ JOIN PATIENT ON PATIENT.PT_NO = REQ.PT_NO " &
+                                           "LEFT JOIN TPA ON TPA.TPA_CODE = REQ.TPA_CODE LEFT JOIN INSURANCE ON INSURANCE.INC_CODE = REQ.INC_CODE " &
+                                           "WHERE REQ.INS_DATE BETWEEN @p0 AND @p1 AND (@p2 IN ('', 'All', 'ALL') OR REQ.TPA_CODE = @p2) " &
+                                           "AND (@p3 IN ('', 'All', 'ALL') OR REQ.INC_CODE = @p3) AND (@p4 = '' OR REQ.PT_NO = @p4) ORDER BY REQ.INS_DATE, REQ.INC_SLNO",
+                                           SqlDate(fromDate), SqlDate(toDate), If(tpaCode, ""), If(insCode, ""), If(ptNo, ""))
         End Function
 
-        Public Function GetProcedureDetails_pro(ByVal incSlno As String, ByVal status As String, ByVal deleted As String) As DataTable
-            Throw New NotImplementedException()
+        ''' <summary>A procedure request's lines whose approval mark (Y, N or R) is the status given, with the mark in words as Status.</summary>
+        Public Function GetProcedureDetails_pro(ByVal incSlno As String, ByVal status As String, ByVal withCodes As String) As DataTable
+            Return ProcedureLines(incSlno, If(status Is Nothing OrElse status = "" OrElse status.ToUpper() = "ALL", "Y,N,R", status))
         End Function
 
+        ''' <summary>A procedure request's lines whose approval mark is one of the comma-separated marks given.</summary>
         Public Function GetProcedureDetails(ByVal incSlno As String, ByVal marks As String, ByVal withCodes As String) As DataTable
-            Throw New NotImplementedException()
+            Return ProcedureLines(incSlno, marks)
         End Function
 
+        Private Function ProcedureLines(ByVal incSlno As String, ByVal marks As String) As DataTable
+            Return DataAccess.GetDataTable("SELECT CPT_CODE, PDC_ALIAS, PDC_DESC, PRN_QTY, SCN_OPRATE, SCN_DISCOUNTPER, NetAmnt, INS_MARK, " &
+                                           "CASE INS_MARK WHEN 'Y' THEN 'Approved' WHEN 'R' THEN 'Rejected' ELSE 'Pending' END AS Status, INS_APPROVALCODE, " &
+                                           "INS_APPROVALCODE AS approvalcode, strftime('%d/%m/%Y', INS_APPDATE) AS INS_APPDATE, REMARKS AS remarks FROM INS_PROCDETAIL " &
+                                           "WHERE INC_SLNO = @p0 AND instr(',' || @p1 || ',', ',' || INS_MARK || ',') > 0 ORDER BY PRN_SLNO", incSlno, marks)
+        End Function
+
+        ''' <summary>A procedure request, of the visit and doctor given when they are not "", with its diagnoses.</summary>
         Public Function GetEauthDetails(ByVal visitSlno As String, ByVal incSlno As String, ByVal doCode As String) As InsEauthDetails
-            Throw New NotImplementedException()
+            Dim details As New InsEauthDetails
+            Dim request = DataAccess.GetDataTable("SELECT REQ.PT_NO, PATIENT.PTC_PTNAME, REQ.MEMBER_ID, REQ.EMIRATES_ID, REQ.ID_PAYER, " &
+                                                  "strftime('%d/%m/%Y', REQ.INS_DATE) AS ReqDate, REQ.COMMENTS, REQ.ENCOUNTER_TYPE FROM INS_PROCREQUEST REQ " &
+                                                  "JOIN PATIENT ON PATIENT.PT_NO = REQ.PT_NO WHERE REQ.INC_SLNO = @p0 AND (@p1 = '' OR REQ.VISIT_SLNO = @p1) " &
+                                                  "AND (@p2 = '' OR REQ.DO_CODE = @p2)", incSlno, If(visitSlno, ""), If(doCode, ""))
+            If request.Rows.Count > 0 Then
+                Dim row = request.Rows(0)
+                details.Ptno = row("PT_NO").ToString() : details.PatientName = row("PTC_PTNAME").ToString()
+                details.MemberID = row("MEMBER_ID").ToString() : details.EmiratesID = row("EMIRATES_ID").ToString()
+                details.IDPayer = row("ID_PAYER").ToString() : details.ReqDate = row("ReqDate").ToString()
+                details.Comments = row("COMMENTS").ToString() : details.EncounterType = row("ENCOUNTER_TYPE").ToString()
+            End If
+            details.dtDiagnosis = DataAccess.GetDataTable("SELECT LevelType, ICD_CODE, icc_desc FROM INS_DIAGNOSIS WHERE INC_SLNO = @p0 ORDER BY rowid", incSlno)
+            Return details
         End Function
 
+        ''' <summary>The insurance company and TPA of a procedure request.</summary>
         Public Function GetInsuranceDetailsByProcedureId(ByVal incSlno As String, ByVal insCode As String, ByVal tpaCode As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT INSURANCE.INC_DESC, TPA.TPA_NAME FROM INS_PROCREQUEST REQ LEFT JOIN INSURANCE ON INSURANCE.INC_CODE = REQ.INC_CODE " &
+                                           "LEFT JOIN TPA ON TPA.TPA_CODE = REQ.TPA_CODE WHERE REQ.INC_SLNO = @p0", incSlno)
         End Function
 
-        Public Function GetInsurancePreRequest(ByVal incSlno As String) As DataTable
-            Throw New NotImplementedException()
+        ''' <summary>A pre-approval request's patient, insurance company and TPA.</summary>
+        Public Function GetInsurancePreRequest(ByVal preSlno As String) As DataTable
+            Return DataAccess.GetDataTable("SELECT PRE.PT_NO AS PatientNo, PATIENT.PTC_PTNAME AS PatientName, INSURANCE.INC_DESC AS INSDESC, TPA.TPA_NAME AS TPAName " &
+                                           "FROM INS_PREAPPROVAL PRE JOIN PATIENT ON PATIENT.PT_NO = PRE.PT_NO LEFT JOIN TPA ON TPA.TPA_CODE = PRE.TPA_CODE " &
+                                           "LEFT JOIN INSURANCE ON INSURANCE.INC_CODE = PRE.INC_CODE WHERE PRE.PRE_SLNO = @p0", preSlno)
         End Function
 
+        ''' <summary>The queries on a request of the type given, internal (I) or external (E), in the order they were made.</summary>
         Public Function GetQueryData(ByVal incSlno As String, ByVal type As String, ByVal queryType As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT strftime('%d/%m/%Y', Q.QDATETIME) AS QDATE, Q.QDATETIME, Q.TYPE, Q.QUERY, USERS.UserName AS USC_NAME, " &
+                                           "Q.IQC_QUERYTYPE, Q.IQC_QUERYASKTO FROM INS_QUERY Q LEFT JOIN USERS ON USERS.UserCode = Q.USER_CODE " &
+                                           "WHERE Q.INC_SLNO = @p0 AND (@p1 = '' OR Q.REQ_TYPE = @p1) AND (@p2 = '' OR Q.IQC_QUERYTYPE = @p2) ORDER BY Q.QDATETIME, Q.IQC_SLNO",
+                                           incSlno, If(type, ""), If(queryType, ""))
+        End Function
+
+        Private Shared Function SqlDate(ByVal value As Date) As String
+            Return value.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Function GetCheckList(ByVal moduleName As String, ByVal slNo As String, ByVal sort As String, ByVal active As String) As DataTable
