@@ -14,8 +14,10 @@ Public Class LetterTests
     Private Function Batch(ByVal tpa As String, ByVal insurance As String) As String
         Dim batchNo = "B" & Guid.NewGuid().ToString("N").Substring(0, 8)
         _site.Execute($"INSERT INTO INS_ECLAIMSUB VALUES ('{batchNo}', '2026-12-01', {tpa}, {insurance}, 'LC');
-                        INSERT INTO BILL VALUES ('{batchNo}-1', 'H1', 'LP1', 'IP7', 'POL1', '2026-11-20', 'LC', 100.5, 10, 90.5, '{batchNo}'),
-                                                ('{batchNo}-2', 'H1', 'LP2', NULL, 'POL2', '2026-11-21', 'LD', 200, 20, 180, '{batchNo}');")
+                        INSERT INTO BILL (OP_NO, HO_CODE, PT_NO, IP_NO, MODULE, POLICY_NO, OPD_DATE, CUC_CODE, OPN_GROSS, OPN_DISCOUNT, CREDIT,
+                                          RPN_PTPAYABLE, DUE_AMOUNT, RECEIVE, INN_SUBNO)
+                        VALUES ('{batchNo}-1', 'H1', 'LP1', 'IP7', 'IP', 'POL1', '2026-11-20', 'LC', 110.5, 10, 90.5, 10, 90.5, 0, '{batchNo}'),
+                               ('{batchNo}-2', 'H1', 'LP2', NULL, 'OP', 'POL2', '2026-11-21', 'LD', 200, 0, 180, 20, 180, 0, '{batchNo}');")
         Return batchNo
     End Function
 

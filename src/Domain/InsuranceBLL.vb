@@ -21,7 +21,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
                                          ByVal pharmacy As Boolean, ByVal others As Boolean, ByVal billStatus As String, ByVal policyNo As String, ByVal batchNo As String,
                                          ByVal custCode As String, ByVal doctorCode As String) As DataTable
             Return DataAccess.GetDataTable("SELECT BILL.IP_NO AS IPNO, BILL.PT_NO AS PTNO, PATIENT.PTC_PTNAME AS PATIENTNAME, BILL.POLICY_NO AS POCODE, " &
-                                           "BILL.OP_NO AS OPNO, strftime('%d/%m/%Y', BILL.OPD_DATE) AS OPDATE, BILL.OPN_NET AS NETAMOUNT, BILL.RPN_PTPAYABLE, " &
+                                           "BILL.OP_NO AS OPNO, strftime('%d/%m/%Y', BILL.OPD_DATE) AS OPDATE, BILL.OPN_GROSS - BILL.OPN_DISCOUNT AS NETAMOUNT, BILL.RPN_PTPAYABLE, " &
                                            "BILL.DUE_AMOUNT AS DUEAMOUNT, CUSTOMER.CUC_NAME AS Customer FROM BILL JOIN PATIENT ON PATIENT.PT_NO = BILL.PT_NO " &
                                            "LEFT JOIN CUSTOMER ON CUSTOMER.CUC_CODE = BILL.CUC_CODE " &
                                            "WHERE BILL.HO_CODE = @p0 AND BILL.INN_SUBNO = @p1 AND (@p2 = '' OR BILL.CUC_CODE = @p2) ORDER BY BILL.OPD_DATE, BILL.OP_NO",
@@ -116,29 +116,55 @@ Namespace Cylaza.Sysatro.CAS.Domain
                                            incSlno, If(type, ""), If(queryType, ""))
         End Function
 
-        Private Shared Function SqlDate(ByVal value As Date) As String
-            Return value.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
-        End Function
-
+        ''' <summary>A claim record's checklist: each item of the module with whether it is enclosed ("true" or "false") and its remark.</summary>
         Public Function GetCheckList(ByVal moduleName As String, ByVal slNo As String, ByVal sort As String, ByVal active As String) As DataTable
-            Throw New NotImplementedException()
+            Return CheckList(moduleName, slNo, Nothing)
         End Function
 
+        ''' <summary>The checklist of a claim record's resubmission of the number given.</summary>
         Public Function GetCheckListResubmission(ByVal moduleName As String, ByVal slNo As String, ByVal checkNo As String, ByVal sort As String, ByVal active As String) As DataTable
-            Throw New NotImplementedException()
+            Return CheckList(moduleName, slNo, checkNo)
         End Function
 
+        Private Function CheckList(ByVal moduleName As String, ByVal slNo As String, ByVal checkNo As String) As DataTable
+            Return DataAccess.GetDataTable("SELECT ITEM.INSCL_ITEMNAME, CASE WHEN CL.ENCLOSED = 1 THEN 'true' ELSE 'false' END AS Status, CL.REMARK AS remark " &
+                                           "FROM INS_CHECKLIST CL JOIN INS_CHECKLISTITEM ITEM ON ITEM.INSCL_SLNO = CL.INSCL_SLNO " &
+                                           "WHERE CL.MODULE = @p0 AND CL.SLNO = @p1 AND CL.CHECKNO IS @p2 ORDER BY ITEM.INSCL_SLNO", moduleName, slNo, checkNo)
+        End Function
+
+        ''' <summary>The names of a patient, an insurance company and a TPA.</summary>
         Public Function GetInsuranceDetailsForCheckList(ByVal ptNo As String, ByVal insCode As String, ByVal tpaCode As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT (SELECT PTC_PTNAME FROM PATIENT WHERE PT_NO = @p0) AS pname, (SELECT INC_DESC FROM INSURANCE WHERE INC_CODE = @p1) AS iname, " &
+                                           "(SELECT TPA_NAME FROM TPA WHERE TPA_CODE = @p2) AS tname", ptNo, insCode, tpaCode)
         End Function
 
+        ''' <summary>A patient's bills in the range, of the module given ("" or "All" for every module).</summary>
         Public Function GetPreviousBill(ByVal ptNo As String, ByVal type As String, ByVal fromDate As Date, ByVal toDate As Date, ByVal billNo As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT BILL.PT_NO, PATIENT.PTC_PTNAME, BILL.MODULE AS MODULES, BILL.OP_NO, BILL.OPD_DATE, DOCTOR.DOC_NAME, CUSTOMER.CUC_NAME, " &
+                                           "INSURANCE.INC_DESC, BILL.OPN_GROSS, BILL.OPN_DISCOUNT, BILL.CREDIT, BILL.RPN_PTPAYABLE, BILL.DUE_AMOUNT AS DUEAMT, BILL.RECEIVE " &
+                                           "FROM BILL JOIN PATIENT ON PATIENT.PT_NO = BILL.PT_NO LEFT JOIN DOCTOR ON DOCTOR.DOC_CODE = BILL.DOC_CODE " &
+                                           "LEFT JOIN CUSTOMER ON CUSTOMER.CUC_CODE = BILL.CUC_CODE LEFT JOIN INSURANCE ON INSURANCE.INC_CODE = BILL.INC_CODE " &
+                                           "WHERE BILL.PT_NO = @p0 AND (@p1 IN ('', 'All', 'ALL') OR BILL.MODULE = @p1) AND BILL.OPD_DATE BETWEEN @p2 AND @p3 " &
+                                           "ORDER BY BILL.OPD_DATE, BILL.OP_NO", ptNo, If(type, ""), SqlDate(fromDate), SqlDate(toDate))
         End Function
 
+        ''' <summary>The reimbursement requisitions of the bills in the range, of the patient, bill and module given, a row for each item asked for.</summary>
         Public Function GetBillDetailsIndmodePrint(ByVal fromDate As Date, ByVal toDate As Date, ByVal ptNo As String, ByVal ipNo As String, ByVal billNo As String,
                                                    ByVal billType As String, ByVal disMode As String, ByVal dis As String, ByVal mode As String, ByVal status As String) As DataTable
-            Throw New NotImplementedException()
+            Return DataAccess.GetDataTable("SELECT BILL.PT_NO AS pt_no, PATIENT.PTC_PTNAME AS ptc_ptname, BILL.OPD_DATE AS billdate, BILL.OP_NO AS billno, " &
+                                           "DOCTOR.DOC_NAME AS doc_name, CUSTOMER.CUC_NAME AS cuc_name, REQ.RI_NO AS ri_no, strftime('%d/%m/%Y', REQ.RID_DATE) AS rid_date, " &
+                                           "strftime('%d/%m/%Y', REQ.RID_RECVDDATE) AS RID_RECVDDATE, strftime('%d/%m/%Y', REQ.RID_DUEDATE) AS RID_DUEDATE, " &
+                                           "USERS.UserName AS USC_NAME, ITEM.INSCL_ITEMNAME FROM INS_REQUISITION REQ JOIN BILL ON BILL.OP_NO = REQ.OP_NO " &
+                                           "JOIN PATIENT ON PATIENT.PT_NO = BILL.PT_NO JOIN USERS ON USERS.UserCode = REQ.USER_CODE " &
+                                           "LEFT JOIN DOCTOR ON DOCTOR.DOC_CODE = BILL.DOC_CODE LEFT JOIN CUSTOMER ON CUSTOMER.CUC_CODE = BILL.CUC_CODE " &
+                                           "JOIN INS_REQUISITIONITEM RI ON RI.RI_NO = REQ.RI_NO JOIN INS_CHECKLISTITEM ITEM ON ITEM.INSCL_SLNO = RI.INSCL_SLNO " &
+                                           "WHERE BILL.OPD_DATE BETWEEN @p0 AND @p1 AND (@p2 = '' OR BILL.PT_NO = @p2) AND (@p3 = '' OR BILL.OP_NO = @p3) " &
+                                           "AND (@p4 IN ('', 'All', 'ALL') OR BILL.MODULE = @p4) ORDER BY REQ.RI_NO, ITEM.INSCL_SLNO",
+                                           SqlDate(fromDate), SqlDate(toDate), If(ptNo, ""), If(billNo, ""), If(billType, ""))
+        End Function
+
+        Private Shared Function SqlDate(ByVal value As Date) As String
+            Return value.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
         End Function
 
     End Class
