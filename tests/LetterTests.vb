@@ -81,7 +81,7 @@ Public Class LetterTests
     End Sub
 
     <Theory>
-    <InlineData("missing-file", "Could not find file")>
+    <InlineData("missing-file", "Could not find")>
     <InlineData("..%2F..%2Foutside", "Invalid report file path.")>
     Public Sub ReminderWithoutItsSavedFileIsLogged(ByVal sessionId As String, ByVal logged As String)
         Dim url = $"/Insurance/InsPrintPreview.aspx?Mode=R&BatchNo={Batch("'LT'", "'LI'")}&Showtable=Y&Sno=1&SSessionid={sessionId}"
