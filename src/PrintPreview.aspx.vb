@@ -1515,7 +1515,7 @@ Partial Class EMR_PrintPreview
                         strCheckList = strCheckList & "<tr><td style='width:20%'>Company Name  </td><td style='width:&nbsp;50%'>:<b> " & _dtPatient.Rows(0)("iname") & "</b></td>"
                     End If
                     If Not IsDBNull(_dtPatient.Rows(0)("tname")) Then
-                        strCheckList = strCheckList & "<tr><tdstyle='width:20%'>TPA Name </td><td style='width:35%'>:&nbsp; <b> " & _dtPatient.Rows(0)("tname") & "</b></td></tr>"
+                        strCheckList = strCheckList & "<tr><td style='width:20%'>TPA Name </td><td style='width:35%'>:&nbsp; <b> " & _dtPatient.Rows(0)("tname") & "</b></td></tr>"
                     End If
                 End If
                 strCheckList = strCheckList & "</table>"
