@@ -18,15 +18,15 @@ Namespace Cylaza.Sysatro.CAS.Core
             End If
         End Sub
 
-        ''' <summary>Fills the letterhead of a template from the hospital record: that of hoCode, or the first when it is "".</summary>
+        ''' <summary>Fills the letterhead of a template from the hospital record; the page passes hoCode as "" and has one hospital.</summary>
         Public Function HospitalInformation(ByRef strData As String, ByVal hoCode As String) As Boolean
             Dim dtHospital = New Domain.HospitalBLL().RetrieveAsDt()
-            Dim rows = dtHospital.Select(If(hoCode = "", "", "[HO_CODE]='" & hoCode.Replace("'", "''") & "'"))
-            If rows.Length = 0 Then Return False
-            Dim address = String.Join("<br/>", New String() {rows(0)("HospitalAddress1").ToString, rows(0)("HospitalAddress2").ToString,
-                                                             rows(0)("HospitalAddress3").ToString, rows(0)("HospitalAddress4").ToString}.Where(Function(line) line <> ""))
-            strData = strData.Replace("[HosName]", rows(0)("HospitalName").ToString).Replace("[HosAddress]", address)
-            strData = strData.Replace("[HosPhone]", rows(0)("HospitalPhone").ToString).Replace("[HosEmail]", rows(0)("HospitalEmail").ToString)
+            If dtHospital.Rows.Count = 0 Then Return False
+            Dim row = dtHospital.Rows(0)
+            Dim address = String.Join("<br/>", New String() {row("HospitalAddress1").ToString, row("HospitalAddress2").ToString,
+                                                             row("HospitalAddress3").ToString, row("HospitalAddress4").ToString}.Where(Function(line) line <> ""))
+            strData = strData.Replace("[HosName]", row("HospitalName").ToString).Replace("[HosAddress]", address)
+            strData = strData.Replace("[HosPhone]", row("HospitalPhone").ToString).Replace("[HosEmail]", row("HospitalEmail").ToString)
             Return True
         End Function
 

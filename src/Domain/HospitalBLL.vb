@@ -10,7 +10,7 @@ Namespace Cylaza.Sysatro.CAS.Domain
         End Function
 
         Public Function RetrieveAsDt() As DataTable
-            Return DataAccess.GetDataTable("SELECT HO_CODE, HospitalName, HospitalAddress1, HospitalAddress2, HospitalAddress3, HospitalAddress4, " &
+            Return DataAccess.GetDataTable("SELECT HospitalName, HospitalAddress1, HospitalAddress2, HospitalAddress3, HospitalAddress4, " &
                                            "HospitalPhone, HospitalEmail FROM HOSPITAL ORDER BY HO_CODE")
         End Function
 
