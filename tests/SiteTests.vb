@@ -19,8 +19,12 @@ Public Class SiteTests
 
     <Fact>
     Public Sub SignedInVisitorGetsThePage()
-        Dim page = New Browser(_site).SignInAndOpen("/Insurance/InsPrintPreview.aspx")
+        Dim browser = New Browser(_site)
+        Dim page = browser.SignInAndOpen("/Insurance/InsPrintPreview.aspx")
         Assert.Contains("<span id=""spTitle"">", page)
         Assert.Contains("<div id=""PrintAreaDiv""", page)
+        Using response = browser.Send("/Insurance/InsPrintPreview.aspx")
+            Assert.Equal("text/html; charset=utf-8", response.ContentType)
+        End Using
     End Sub
 End Class
