@@ -1377,6 +1377,7 @@ Partial Class EMR_PrintPreview
                     If (objdtQuery.Rows(a)("TYPE") = "ASK") Then
 
                         If (usertype = objdtQuery.Rows(a)("TYPE")) Then
+                            St_S = St_S & "<tr><td align='left' style='padding:3px;align=left;white-space:pre-line;width: 100px; max-width: 100px;word-break: break-word; overflow: hidden; text-overflow: ellipsis;' ><div><i><strong>" & IIf(IsDBNull(objdtQuery.Rows(a)("QDATETIME")), "", Format(objdtQuery.Rows(a)("QDATETIME"), "hh:mm:ss tt")) & "</strong></i></div><div class='Query'>" & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))) & "</div></td></tr>"
                         Else
                             St_S = St_S & "<tr>"
                             St_S = St_S & "<td align='left' style='padding:3px;align=left;white-space:pre-line;width: 100px; max-width: 100px;word-break: break-word; overflow: hidden; text-overflow: ellipsis;' >"
@@ -1386,8 +1387,8 @@ Partial Class EMR_PrintPreview
                             End If
                             St_S = St_S & "<i><strong>&nbsp;&nbsp;" & IIf(IsDBNull(objdtQuery.Rows(a)("USC_NAME")), "", objdtQuery.Rows(a)("USC_NAME")) & "&nbsp;Asked >" & "</strong></i><br>"
                             St_S = St_S & "<div><i><strong>" & IIf(IsDBNull(objdtQuery.Rows(a)("QDATETIME")), "", Format(objdtQuery.Rows(a)("QDATETIME"), "hh:mm:ss tt")) & "</strong></i></div>"
-                            St_S = St_S & "<div class='Query' title='" & IIf(IsDBNull(objdtQuery.Rows(a)("USC_NAME")), "", objdtQuery.Rows(a)("USC_NAME")) & "&nbsp;Asked :&nbsp;" & IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY")) & "' >"
-                            St_S = St_S & IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))
+                            St_S = St_S & "<div class='Query' title='" & IIf(IsDBNull(objdtQuery.Rows(a)("USC_NAME")), "", objdtQuery.Rows(a)("USC_NAME")) & "&nbsp;Asked :&nbsp;" & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))) & "' >"
+                            St_S = St_S & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY")))
                             St_S = St_S & "</div>"
                             St_S = St_S & "</td>"
                             St_S = St_S & "</tr>"
@@ -1396,6 +1397,7 @@ Partial Class EMR_PrintPreview
 
                     ElseIf (objdtQuery.Rows(a)("TYPE") = "REP") Then
                         If (usertype = objdtQuery.Rows(a)("TYPE")) Then
+                            St_S = St_S & "<tr><td align='right' style='padding:3px;align=left;white-space:pre-line;width: 100px; max-width: 100px;word-break: break-word; overflow: hidden; text-overflow: ellipsis;' ><div><i><strong>" & IIf(IsDBNull(objdtQuery.Rows(a)("QDATETIME")), "", Format(objdtQuery.Rows(a)("QDATETIME"), "hh:mm:ss tt")) & "</strong></i></div><div class='RQuery'>" & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))) & "</div></td></tr>"
                         Else
                             St_S = St_S & "<tr>"
                             St_S = St_S & "<td align='right' style='padding:3px;align=left;white-space:pre-line;width: 100px; max-width: 100px;word-break: break-word; overflow: hidden; text-overflow: ellipsis;' >"
@@ -1411,8 +1413,8 @@ Partial Class EMR_PrintPreview
                                 St_S = St_S & "<img class='RUserType' title='External Query' style='width: 15px;' src='../img/Priority03.png' tooltip='External Query'>"
                             End If
                             St_S = St_S & "<br><div><i><strong>" & IIf(IsDBNull(objdtQuery.Rows(a)("QDATETIME")), "", Format(objdtQuery.Rows(a)("QDATETIME"), "hh:mm:ss tt")) & "</strong></i></div>"
-                            St_S = St_S & "<div class='RQuery' title='" & IIf(IsDBNull(objdtQuery.Rows(a)("USC_NAME")), "", objdtQuery.Rows(a)("USC_NAME")) & "&nbsp;Replied :&nbsp;" & IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY")) & "' >"
-                            St_S = St_S & IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))
+                            St_S = St_S & "<div class='RQuery' title='" & IIf(IsDBNull(objdtQuery.Rows(a)("USC_NAME")), "", objdtQuery.Rows(a)("USC_NAME")) & "&nbsp;Replied :&nbsp;" & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY"))) & "' >"
+                            St_S = St_S & Server.HtmlEncode(IIf(IsDBNull(objdtQuery.Rows(a)("QUERY")), "", objdtQuery.Rows(a)("QUERY")))
                             St_S = St_S & "</div>"
                             St_S = St_S & "</td>"
                             St_S = St_S & "</tr>"

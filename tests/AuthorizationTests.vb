@@ -125,13 +125,16 @@ Public Class AuthorizationTests
         Dim incSlno = ProcedureRequest("Q", "N")
         _site.Execute($"INSERT INTO INS_QUERY (INC_SLNO, REQ_TYPE, TYPE, IQC_QUERYTYPE, IQC_QUERYASKTO, QUERY, USER_CODE, QDATETIME) VALUES
                         ('{incSlno}', 'P', 'ASK', 'E', 'D', 'Why an MRI?', 'ADMIN', '2030-05-10 09:15:00'),
+                        ('{incSlno}', 'P', 'ASK', 'E', 'D', 'Is a CT enough?', 'ADMIN', '2030-05-10 09:20:00'),
                         ('{incSlno}', 'P', 'REP', 'E', 'D', 'Severe pain.', 'ADMIN', '2030-05-10 14:00:00'),
-                        ('{incSlno}', 'P', 'ASK', 'E', 'N', 'Vitals?', 'ADMIN', '2030-05-11 08:00:00'),
+                        ('{incSlno}', 'P', 'REP', 'E', 'D', 'No, it is not.', 'ADMIN', '2030-05-10 14:05:00'),
+                        ('{incSlno}', 'P', 'ASK', 'E', 'N', 'Patient''s vitals?', 'ADMIN', '2030-05-11 08:00:00'),
                         ('{incSlno}', 'P', 'REP', 'E', 'N', 'Normal.', 'ADMIN', '2030-05-11 09:00:00'),
                         ('{incSlno}', 'P', 'ASK', 'I', 'D', 'Internal note.', 'ADMIN', '2030-05-11 10:00:00');")
         Dim page = New Browser(_site).SignInAndOpen($"/Insurance/InsPrintPreview.aspx?Mode=Q&Inc_slno={incSlno}&Visitslno=V1&DoCode=D1&Ex=E&Type=P")
         Assert.Contains("Patient Name : john smith", page)
-        Assert.Matches("<strong>External Query - 10/05/2030</strong>.*Why an MRI\?.*Severe pain\..*<strong>11/05/2030</strong>.*Vitals\?.*Normal\.", page)
+        Assert.Matches("<strong>External Query - 10/05/2030</strong>.*Why an MRI\?.*Is a CT enough\?.*Severe pain\..*No, it is not\..*<strong>11/05/2030</strong>.*Patient&#39;s vitals\?.*Normal\.", page)
+        Assert.Contains("title='Administrator&nbsp;Asked :&nbsp;Patient&#39;s vitals?'", page)
         Assert.Matches("&nbsp;Replied </strong></i><div class='RUserType' title='Doctor'[^>]*>D</div>.*Severe pain", page)
         Assert.Matches("&nbsp;Replied </strong></i><div class='RUserType' title='Nurse'[^>]*>N</div>.*Normal", page)
         Assert.DoesNotContain("Internal note.", page)
