@@ -405,13 +405,13 @@ Partial Class EMR_PrintPreview
                 If Not IsDBNull(dt.Rows(0)("RID_RECVDDATE")) Then
                     _FileData = _FileData.Replace("[RecDate]", StrConv(dt.Rows(0)("RID_RECVDDATE"), VbStrConv.ProperCase))
                 Else
-                    _FileData = _FileData.Replace("[RecDate]", recdte)
+                    _FileData = _FileData.Replace("[RecDate]", Server.HtmlEncode(recdte))
                 End If
 
                 If Not IsDBNull(dt.Rows(0)("RID_DUEDATE")) Then
                     _FileData = _FileData.Replace("[RetDate]", StrConv(dt.Rows(0)("RID_DUEDATE"), VbStrConv.ProperCase))
                 Else
-                    _FileData = _FileData.Replace("[RetDate]", duedte)
+                    _FileData = _FileData.Replace("[RetDate]", Server.HtmlEncode(duedte))
                 End If
                 _FileData = _FileData.Replace("[date]", CStr(mydate))
                 _FileData = _FileData.Replace("[user]", StrConv(dt.Rows(0)("USC_NAME"), VbStrConv.ProperCase))
@@ -472,8 +472,8 @@ Partial Class EMR_PrintPreview
 
             Dim strBatchNo As String = ""
             Dim BatchNo = Request("BatchNo")
-            striptno = striptno.Replace("[ClaimNo]", BatchNo)
-            striptno = striptno.Replace("[TranNo]", BatchNo)
+            striptno = striptno.Replace("[ClaimNo]", Server.HtmlEncode(BatchNo))
+            striptno = striptno.Replace("[TranNo]", Server.HtmlEncode(BatchNo))
 
             striptno = striptno.Replace("[Date]", DateTime.Now.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
 
@@ -664,8 +664,8 @@ Partial Class EMR_PrintPreview
 
             Dim strBatchNo As String = ""
             Dim BatchNo = Request("BatchNo")
-            striptno = striptno.Replace("[ClaimNo]", BatchNo)
-            striptno = striptno.Replace("[TranNo]", BatchNo)
+            striptno = striptno.Replace("[ClaimNo]", Server.HtmlEncode(BatchNo))
+            striptno = striptno.Replace("[TranNo]", Server.HtmlEncode(BatchNo))
 
             striptno = striptno.Replace("[Date]", DateTime.Now.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
 
@@ -1508,10 +1508,10 @@ Partial Class EMR_PrintPreview
                     If Not IsDBNull(_dtPatient.Rows(0)("pname")) Then
                         strCheckList = strCheckList & "<td style='width:20%'>Patient Name  </td><td style='width:20%'>:&nbsp;<b> " & _dtPatient.Rows(0)("pname") & "</b></td>"
                     End If
-                    strCheckList = strCheckList & "<td style='width:15%'>Patient ID </td><td style='width:50%'>:&nbsp;<b>" & strPatientId & "</b></td></tr>"
-                    strCheckList = strCheckList & "<tr><td style='width:20%'>Bill #  </td><td style='width:20%'>:&nbsp;<b> " & strSplitDetails(0) & "</b></td></tr>"
-                    strCheckList = strCheckList & "<tr><td style='width:20%'>Amount  </td><td style='width:20%'>:&nbsp;<b> " & strSplitDetails(1) & "</b></td>"
-                    strCheckList = strCheckList & "<td style='width:10%'>Credit Amount </td><td style='width:15%'>:&nbsp;<b> " & strSplitDetails(2) & "</b></td></tr>"
+                    strCheckList = strCheckList & "<td style='width:15%'>Patient ID </td><td style='width:50%'>:&nbsp;<b>" & Server.HtmlEncode(strPatientId) & "</b></td></tr>"
+                    strCheckList = strCheckList & "<tr><td style='width:20%'>Bill #  </td><td style='width:20%'>:&nbsp;<b> " & Server.HtmlEncode(strSplitDetails(0)) & "</b></td></tr>"
+                    strCheckList = strCheckList & "<tr><td style='width:20%'>Amount  </td><td style='width:20%'>:&nbsp;<b> " & Server.HtmlEncode(strSplitDetails(1)) & "</b></td>"
+                    strCheckList = strCheckList & "<td style='width:10%'>Credit Amount </td><td style='width:15%'>:&nbsp;<b> " & Server.HtmlEncode(strSplitDetails(2)) & "</b></td></tr>"
 
                     If Not IsDBNull(_dtPatient.Rows(0)("iname")) Then
                         strCheckList = strCheckList & "<tr><td style='width:20%'>Company Name  </td><td style='width:&nbsp;50%'>:<b> " & _dtPatient.Rows(0)("iname") & "</b></td>"

@@ -11,8 +11,8 @@ Public Class LetterTests
     End Sub
 
     ''' <summary>A batch sent to the payers given, with a bill of John Smith's (customer LC) and one of Jane Doe's (LD).</summary>
-    Private Function Batch(ByVal tpa As String, ByVal insurance As String) As String
-        Dim batchNo = "B" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Private Function Batch(ByVal tpa As String, ByVal insurance As String, Optional ByVal prefix As String = "B") As String
+        Dim batchNo = prefix & Guid.NewGuid().ToString("N").Substring(0, 8)
         _site.Execute($"INSERT INTO INS_ECLAIMSUB VALUES ('{batchNo}', '2026-12-01', {tpa}, {insurance}, 'LC');
                         INSERT INTO BILL (OP_NO, HO_CODE, PT_NO, IP_NO, MODULE, POLICY_NO, OPD_DATE, CUC_CODE, OPN_GROSS, OPN_DISCOUNT, CREDIT,
                                           RPN_PTPAYABLE, DUE_AMOUNT, RECEIVE, INN_SUBNO)
@@ -23,9 +23,9 @@ Public Class LetterTests
 
     <Fact>
     Public Sub CoverLetterGoesToTheBatchsTpaWithItsBillsAndTotal()
-        Dim batchNo = Batch("'LT'", "'LI'")
-        Dim page = New Browser(_site).SignInAndOpen("/Insurance/InsPrintPreview.aspx?BatchNo=" & batchNo)
-        Assert.Contains("Claim No : " & batchNo, page)
+        Dim batchNo = Batch("'LT'", "'LI'", "R&D-")
+        Dim page = New Browser(_site).SignInAndOpen("/Insurance/InsPrintPreview.aspx?BatchNo=" & Uri.EscapeDataString(batchNo))
+        Assert.Contains("Claim No : " & batchNo.Replace("&", "&amp;"), page)
         Assert.Contains(" TO <br>CLAIM DEPARTMENT <br>ALPHA TPA<br>12 CLAIMS ROAD,DUBAI", page)
         Assert.Contains("Dear Sir", page)
         Assert.Contains(">IP7/<br>LP1</td>", page)

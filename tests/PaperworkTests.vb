@@ -30,9 +30,9 @@ Public Class PaperworkTests
         _site.Execute($"INSERT INTO INS_CHECKLIST VALUES ('{_id}', '{_id}-IP', NULL, {Item("Claim form")}, 1, 'signed'),
                                                        ('{_id}', '{_id}-IP', NULL, {Item("Discharge summary")}, 0, NULL),
                                                        ('{_id}', '{_id}-IP', '2', {Item("Lab reports")}, 1, 'resent');")
-        Dim page = Open($"Mode=CLPrint&Module={_id}&SlNo={_id}-IP&Ptno={_id}&InsCode=WI&TPCode=WT&details={_id}-IP%3F1200%3F1000&checkno=True")
+        Dim page = Open($"Mode=CLPrint&Module={_id}&SlNo={_id}-IP&Ptno={_id}&InsCode=WI&TPCode=WT&details={_id}-IP%26OP%3F1200%3F1000&checkno=True")
         For Each shown In {"<b>CHECKLIST FOR ENCLOSURES</b>", "Patient Name  </td><td style='width:20%'>:&nbsp;<b> john smith</b>", $"Patient ID </td><td style='width:50%'>:&nbsp;<b>{_id}</b>",
-                           $"Bill #  </td><td style='width:20%'>:&nbsp;<b> {_id}-IP</b>", "Amount  </td><td style='width:20%'>:&nbsp;<b> 1200</b>",
+                           $"Bill #  </td><td style='width:20%'>:&nbsp;<b> {_id}-IP&amp;OP</b>", "Amount  </td><td style='width:20%'>:&nbsp;<b> 1200</b>",
                            "Credit Amount </td><td style='width:15%'>:&nbsp;<b> 1000</b>", ":<b> beta insurance</b>", "<td style='width:20%'>TPA Name </td><td style='width:35%'>:&nbsp; <b> alpha tpa</b>", "Printed by : Administrator"}
             Assert.Contains(shown, page)
         Next
