@@ -176,7 +176,7 @@ Partial Class EMR_PrintPreview
             _FileData = _FileData.Replace("[EmiratesID]", IIf(objEauth.EmiratesID = "", "", objEauth.EmiratesID))
             _FileData = _FileData.Replace("[AuthRefNo]", IIf(objEauth.IDPayer = "", "", objEauth.IDPayer))
             _FileData = _FileData.Replace("[RequestedDate]", IIf(objEauth.ReqDate = "", "", objEauth.ReqDate))
-            _FileData = _FileData.Replace("[Comments]", IIf(objEauth.ReqDate = "", "", objEauth.Comments))
+            _FileData = _FileData.Replace("[Comments]", IIf(objEauth.Comments = "", "", objEauth.Comments))
             _FileData = _FileData.Replace("[User]", Session("UserName"))
             _FileData = _FileData.Replace("[EncounterType]", IIf(objEauth.EncounterType = "", "", objEauth.EncounterType))
 
@@ -1338,7 +1338,7 @@ Partial Class EMR_PrintPreview
                 _FileData = _FileData.Replace("[EmiratesID]", IIf(objEauth.EmiratesID = "", "", objEauth.EmiratesID))
                 _FileData = _FileData.Replace("[AuthRefNo]", IIf(objEauth.IDPayer = "", "", objEauth.IDPayer))
                 _FileData = _FileData.Replace("[RequestedDate]", IIf(objEauth.ReqDate = "", "", objEauth.ReqDate))
-                _FileData = _FileData.Replace("[Comments]", IIf(objEauth.ReqDate = "", "", objEauth.Comments))
+                _FileData = _FileData.Replace("[Comments]", IIf(objEauth.Comments = "", "", objEauth.Comments))
                 _FileData = _FileData.Replace("[User]", Session("UserName"))
                 _FileData = _FileData.Replace("[EncounterType]", IIf(objEauth.EncounterType = "", "", objEauth.EncounterType))
 
@@ -1499,8 +1499,8 @@ Partial Class EMR_PrintPreview
             Else
                 dtCheckList = objBLLInsurance.GetCheckList(strModule, strSlNo, "sort", "Y")
             End If
+            strCheckList = strFileData.ToString()
             If Not IsNothing(dtCheckList) AndAlso dtCheckList.Rows.Count > 0 Then
-                strCheckList = strFileData.ToString()
                 strCheckList = strCheckList & "<table  style='margin-top:-10px;line-height:24px;color:navy;text-align:left;float:Left;color: #187DDB;background-color: white;padding: 15px;width:95%;'>"
                 strCheckList = strCheckList & "<tr><td colspan='3' style='text-align: center;color: black;font-size: large;'> <b>CHECKLIST FOR ENCLOSURES</b></td><tr>"
                 _dtPatient = objBLLInsurance.GetInsuranceDetailsForCheckList(strPatientId.Trim, strInsCode.Trim, strTPCode.Trim)
