@@ -38,8 +38,7 @@ Public Class insurance_insprintpreview_aspx
 
     <DebuggerNonUserCode()>
     Private Function __BuildControl__control3() As HtmlTitle
-        Dim title As New HtmlTitle()
-        Return title
+        Return New HtmlTitle()
     End Function
 
     <DebuggerNonUserCode()>
@@ -89,22 +88,15 @@ Public Class insurance_insprintpreview_aspx
     <DebuggerNonUserCode()>
     Private Function __BuildControl__control2() As HtmlHead
         Dim head As New HtmlHead("head")
-        Dim title As HtmlTitle = __BuildControl__control3()
-        Dim blueStyleLink, reportStyleLink, emrStyleLink, patientRecordLink, iconLink As HtmlLink
         Dim parser As IParserAccessor = head
-        parser.AddParsedSubObject(title)
-        blueStyleLink = __BuildControl__control4()
-        parser.AddParsedSubObject(blueStyleLink)
-        reportStyleLink = __BuildControl__control5()
-        parser.AddParsedSubObject(reportStyleLink)
+        parser.AddParsedSubObject(__BuildControl__control3())
+        parser.AddParsedSubObject(__BuildControl__control4())
+        parser.AddParsedSubObject(__BuildControl__control5())
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(0, 437, True))
-        emrStyleLink = __BuildControl__control6()
-        parser.AddParsedSubObject(emrStyleLink)
-        patientRecordLink = __BuildControl__control7()
-        parser.AddParsedSubObject(patientRecordLink)
+        parser.AddParsedSubObject(__BuildControl__control6())
+        parser.AddParsedSubObject(__BuildControl__control7())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    <!-- Fav and touch icons -->" & vbCrLf & "    "))
-        iconLink = __BuildControl__control8()
-        parser.AddParsedSubObject(iconLink)
+        parser.AddParsedSubObject(__BuildControl__control8())
         parser.AddParsedSubObject(Me.CreateResourceBasedLiteralControl(437, 4724, True))
         Return head
     End Function
@@ -175,11 +167,9 @@ Public Class insurance_insprintpreview_aspx
         div.TemplateControl = Me
         div.ID = "PrintAreaDiv"
         CType(div, IAttributeAccessor).SetAttribute("style", "display: block")
-        Dim grid As GridView
         Dim parser As IParserAccessor = div
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                        "))
-        grid = __BuildControlgrdList()
-        parser.AddParsedSubObject(grid)
+        parser.AddParsedSubObject(__BuildControlgrdList())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
         Return div
     End Function
@@ -289,41 +279,27 @@ Public Class insurance_insprintpreview_aspx
 
     <DebuggerNonUserCode()>
     Private Sub __BuildControl__control10(ByVal __ctrl As Control)
-        Dim printArea, footerDiv As HtmlGenericControl
-        Dim button As Button
-        Dim bannerHidden, valueHidden, headerHidden, footerHidden, radioHidden As HtmlInputHidden
-        Dim dataDiv, headerDiv As HtmlGenericControl
         Dim parser As IParserAccessor = __ctrl
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        printArea = __BuildControlPrintAreaDiv()
-        parser.AddParsedSubObject(printArea)
+        parser.AddParsedSubObject(__BuildControlPrintAreaDiv())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    </div>" & vbCrLf & "                <div id=""hdnbutton"" style=""visibility: hidden"">" & vbCrLf & "                    "))
-        button = __BuildControlhidden_button()
-        parser.AddParsedSubObject(button)
+        parser.AddParsedSubObject(__BuildControlhidden_button())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        bannerHidden = __BuildControlhdn_banner()
-        parser.AddParsedSubObject(bannerHidden)
+        parser.AddParsedSubObject(__BuildControlhdn_banner())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        valueHidden = __BuildControlhdn_value()
-        parser.AddParsedSubObject(valueHidden)
+        parser.AddParsedSubObject(__BuildControlhdn_value())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        headerHidden = __BuildControlhdn_header()
-        parser.AddParsedSubObject(headerHidden)
+        parser.AddParsedSubObject(__BuildControlhdn_header())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        footerHidden = __BuildControlhdn_footer()
-        parser.AddParsedSubObject(footerHidden)
+        parser.AddParsedSubObject(__BuildControlhdn_footer())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        radioHidden = __BuildControlhdn_radiovalue()
-        parser.AddParsedSubObject(radioHidden)
+        parser.AddParsedSubObject(__BuildControlhdn_radiovalue())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        dataDiv = __BuildControllitData()
-        parser.AddParsedSubObject(dataDiv)
+        parser.AddParsedSubObject(__BuildControllitData())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        headerDiv = __BuildControldiv_header()
-        parser.AddParsedSubObject(headerDiv)
+        parser.AddParsedSubObject(__BuildControldiv_header())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                    "))
-        footerDiv = __BuildControldiv_footer()
-        parser.AddParsedSubObject(footerDiv)
+        parser.AddParsedSubObject(__BuildControldiv_footer())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                </div>" & vbCrLf & "                "))
     End Sub
 
@@ -341,27 +317,17 @@ Public Class insurance_insprintpreview_aspx
         Dim form As New HtmlForm()
         frmPrintPreview = form
         form.ID = "frmPrintPreview"
-        Dim titleSpan As HtmlGenericControl
-        Dim manager As ScriptManager
-        Dim toolsDiv As HtmlGenericControl
-        Dim progress As UpdateProgress
-        Dim panel As UpdatePanel
         Dim parser As IParserAccessor = form
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        <div class=""TitleDisplay"">" & vbCrLf & "        "))
-        titleSpan = __BuildControlspTitle()
-        parser.AddParsedSubObject(titleSpan)
+        parser.AddParsedSubObject(__BuildControlspTitle())
         parser.AddParsedSubObject(New LiteralControl("</div>" & vbCrLf & "        "))
-        manager = __BuildControlScriptManager1()
-        parser.AddParsedSubObject(manager)
+        parser.AddParsedSubObject(__BuildControlScriptManager1())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "        <div id=""PGBorder"" style=""margin-top: 35px; overflow: auto;"">" & vbCrLf & "           " & vbCrLf & "                     "))
-        toolsDiv = __BuildControldivTools()
-        parser.AddParsedSubObject(toolsDiv)
+        parser.AddParsedSubObject(__BuildControldivTools())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-        progress = __BuildControldivLoadMessage()
-        parser.AddParsedSubObject(progress)
+        parser.AddParsedSubObject(__BuildControldivLoadMessage())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "            "))
-        panel = __BuildControlUpdatePanel1()
-        parser.AddParsedSubObject(panel)
+        parser.AddParsedSubObject(__BuildControlUpdatePanel1())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "    "))
         Return form
     End Function
@@ -370,15 +336,11 @@ Public Class insurance_insprintpreview_aspx
     Private Sub __BuildControlTree(ByVal __ctrl As insurance_insprintpreview_aspx)
         __ctrl.EnableEventValidation = False
         InitializeCulture()
-        Dim head As HtmlHead
-        Dim form As HtmlForm
         Dim parser As IParserAccessor = __ctrl
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & vbCrLf & "<!DOCTYPE html PUBLIC ""-//W3C//DTD XHTML 1.0 Transitional//EN"" ""http://www.w3.org/TR/xhtml1/DTD/xhtml1-transitional.dtd"">" & vbCrLf & "<html xmlns=""http://www.w3.org/1999/xhtml"">" & vbCrLf))
-        head = __BuildControl__control2()
-        parser.AddParsedSubObject(head)
+        parser.AddParsedSubObject(__BuildControl__control2())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "<body>" & vbCrLf & "    "))
-        form = __BuildControlfrmPrintPreview()
-        parser.AddParsedSubObject(form)
+        parser.AddParsedSubObject(__BuildControlfrmPrintPreview())
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "</body>" & vbCrLf & "</html>" & vbCrLf))
     End Sub
 
