@@ -118,7 +118,7 @@ Partial Class EMR_PrintPreview
             _HosPhoneNum = dtHos.Rows(0)("HospitalPhone").ToString() : _HosEmail = dtHos.Rows(0)("HospitalEmail").ToString()
             Dim _genFun As New GenFunction
             _HospitalDto = _HospitalBll.Retrieve(_Criteria).ElementAtOrDefault(0)
-            decimalCount = Convert.ToDecimal(_HospitalDto.HospitalDecimal)
+            decimalCount = _HospitalDto.HospitalDecimal
             _genFun.CheckSession()
             hdn_radiovalue.Value = Request.QueryString("Page")
             Dim mode As String = Request("Mode")
@@ -300,7 +300,7 @@ Partial Class EMR_PrintPreview
             _FileData = _FileData.Replace("[Details]", table1.ToString)
 
             _FileData = _FileData.Replace("[PrintDate]", _genFun.GetDateString(CDate(Date.Today().ToString("dd/MM/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture)), "dd/MM/yyyy"))
-            PrintAreaDiv.InnerHtml = _FileData.ToString()
+            PrintAreaDiv.InnerHtml = _FileData
 
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & _
@@ -349,7 +349,7 @@ Partial Class EMR_PrintPreview
 
             If dt.Rows.Count = 0 Then
                 _FileData = "<div style='margin-top:10px' class='cssNoContent'>Item Details Not Found.</div>"
-                PrintAreaDiv.InnerHtml = _FileData.ToString()
+                PrintAreaDiv.InnerHtml = _FileData
             Else
                 Dim i As Integer = 0
                 Dim sRate As String = ""
@@ -430,7 +430,7 @@ Partial Class EMR_PrintPreview
 
                 _FileData = _FileData.Replace("[SubReport]", objSb.ToString)
 
-                PrintAreaDiv.InnerHtml = _FileData.ToString()
+                PrintAreaDiv.InnerHtml = _FileData
 
             End If
 
@@ -465,7 +465,7 @@ Partial Class EMR_PrintPreview
             strpath = Server.MapPath("~") & "\html\"
             Dim obj As New FileInfo(strpath & "InsuranceCoverLetter.html")
             Dim _sr As StreamReader = obj.OpenText
-            striptno = _sr.ReadToEnd().ToString
+            striptno = _sr.ReadToEnd()
             striptno = Server.HtmlDecode(striptno)
             _sr.Close()
             _genFun.HospitalInformation(striptno, "")
@@ -657,7 +657,7 @@ Partial Class EMR_PrintPreview
             strpath = Server.MapPath("~") & "\html\"
             Dim obj As New FileInfo(strpath & "InsuranceCoverLetter.html")
             Dim _sr As StreamReader = obj.OpenText
-            striptno = _sr.ReadToEnd().ToString
+            striptno = _sr.ReadToEnd()
             striptno = Server.HtmlDecode(striptno)
             _sr.Close()
             _genFun.HospitalInformation(striptno, "")
@@ -1437,7 +1437,7 @@ Partial Class EMR_PrintPreview
 
 
             _FileData = _FileData.Replace("[PrintDate]", _genFun.GetDateString(CDate(DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture)), "dd/MM/yyyy"))
-            PrintAreaDiv.InnerHtml = _FileData.ToString()
+            PrintAreaDiv.InnerHtml = _FileData
             PrintAreaDiv.Visible = True
         Catch ex As Exception
 
@@ -1499,7 +1499,7 @@ Partial Class EMR_PrintPreview
             Else
                 dtCheckList = objBLLInsurance.GetCheckList(strModule, strSlNo, "sort", "Y")
             End If
-            strCheckList = strFileData.ToString()
+            strCheckList = strFileData
             If Not IsNothing(dtCheckList) AndAlso dtCheckList.Rows.Count > 0 Then
                 strCheckList = strCheckList & "<table  style='margin-top:-10px;line-height:24px;color:navy;text-align:left;float:Left;color: #187DDB;background-color: white;padding: 15px;width:95%;'>"
                 strCheckList = strCheckList & "<tr><td colspan='3' style='text-align: center;color: black;font-size: large;'> <b>CHECKLIST FOR ENCLOSURES</b></td><tr>"
@@ -1646,12 +1646,12 @@ Partial Class EMR_PrintPreview
                     objsb.AppendLine("<td>" & IIf(IsDBNull(dt.Rows(j)("DOC_NAME")), "", StrConv(dt.Rows(j)("DOC_NAME").ToString(), VbStrConv.ProperCase)) & "</td>")
                     objsb.AppendLine("<td>" & IIf(IsDBNull(dt.Rows(j)("CUC_NAME")), "", StrConv(dt.Rows(j)("CUC_NAME").ToString(), VbStrConv.ProperCase)) & "</td>")
                     objsb.AppendLine("<td>" & IIf(IsDBNull(dt.Rows(j)("INC_DESC")), "", StrConv(dt.Rows(j)("INC_DESC").ToString(), VbStrConv.ProperCase)) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("OPN_GROSS")), "", FormatNumber(Val(dt.Rows(j)("OPN_GROSS").ToString()), CType(decimalCount, Integer))) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("OPN_DISCOUNT")), "", FormatNumber(Val(dt.Rows(j)("OPN_DISCOUNT").ToString()), CType(decimalCount, Integer))) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("CREDIT")), "", FormatNumber(Val(dt.Rows(j)("CREDIT").ToString()), CType(decimalCount, Integer))) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("RPN_PTPAYABLE")), "", FormatNumber(Val(dt.Rows(j)("RPN_PTPAYABLE").ToString()), CType(decimalCount, Integer))) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("DUEAMT")), "", FormatNumber(Val(dt.Rows(j)("DUEAMT").ToString()), CType(decimalCount, Integer))) & "</td>")
-                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("RECEIVE")), "", FormatNumber(Val(dt.Rows(j)("RECEIVE").ToString()), CType(decimalCount, Integer))) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("OPN_GROSS")), "", FormatNumber(Val(dt.Rows(j)("OPN_GROSS").ToString()), decimalCount)) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("OPN_DISCOUNT")), "", FormatNumber(Val(dt.Rows(j)("OPN_DISCOUNT").ToString()), decimalCount)) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("CREDIT")), "", FormatNumber(Val(dt.Rows(j)("CREDIT").ToString()), decimalCount)) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("RPN_PTPAYABLE")), "", FormatNumber(Val(dt.Rows(j)("RPN_PTPAYABLE").ToString()), decimalCount)) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("DUEAMT")), "", FormatNumber(Val(dt.Rows(j)("DUEAMT").ToString()), decimalCount)) & "</td>")
+                    objsb.AppendLine("<td style='text-align:right;'>" & IIf(IsDBNull(dt.Rows(j)("RECEIVE")), "", FormatNumber(Val(dt.Rows(j)("RECEIVE").ToString()), decimalCount)) & "</td>")
 
                     objsb.AppendLine("</tr>")
                 Next
