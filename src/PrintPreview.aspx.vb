@@ -1175,8 +1175,8 @@ Partial Class EMR_PrintPreview
                         objsb.AppendLine("      <td style='width:10%;'>" & dt.Rows(j)("INC_DESC").ToString() & "</td>")
                         objsb.AppendLine("      <td style='width:10%;'> " & dt.Rows(j)("INS_DATE").ToString() & "</td>")
                         Dim flag As Integer = 0
-                        Dim flag_R As Integer = 0
                         Dim flag_N As Integer = 0
+                        Dim flag_R As Integer = 0
                         If (IIf(IsDBNull(dt.Rows(j)("INC_CLOSE")), "", dt.Rows(j)("INC_CLOSE")) = "N") Then
                             objsb.AppendLine("<td style='width:10%;text-align:left;'> Not Sent </td>")
                         ElseIf (IIf(IsDBNull(dt.Rows(j)("INC_CLOSE")), "", dt.Rows(j)("INC_CLOSE")) = "S") Then
@@ -1187,18 +1187,18 @@ Partial Class EMR_PrintPreview
                                 If Mark = "Y" Then
                                     flag = 1
                                 ElseIf Mark = "N" Then
-                                    flag_R = 1
-                                ElseIf Mark = "R" Then
                                     flag_N = 1
+                                ElseIf Mark = "R" Then
+                                    flag_R = 1
                                 End If
                             Next
-                            If flag = 1 And flag_R = 1 And flag_N = 1 Or flag = 1 And flag_R = 1 And flag_N = 0 Then
+                            If flag = 1 And flag_N = 1 And flag_R = 1 Or flag = 1 And flag_N = 1 And flag_R = 0 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partialy Approved/Pending/Rejected'> Partialy Approved </td>")
-                            ElseIf flag = 1 And flag_R = 0 And flag_N = 1 Or flag = 0 And flag_R = 0 And flag_N = 1 Then
+                            ElseIf flag = 1 And flag_N = 0 And flag_R = 1 Or flag = 0 And flag_N = 0 And flag_R = 1 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partially Approved&PartiallyRejected or fully Rejected'> Completed(R) </td>")
-                            ElseIf flag = 1 And flag_R = 0 And flag_N = 0 Then
+                            ElseIf flag = 1 And flag_N = 0 And flag_R = 0 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Fully Approved'> Completed(F) </td>")
-                            ElseIf flag = 0 And flag_R = 1 And flag_N = 1 Then
+                            ElseIf flag = 0 And flag_N = 1 And flag_R = 1 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partialy Pending/Rejected'> Partialy Rejected </td>")
                             Else
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Sent'> Sent </td>")
@@ -1212,18 +1212,18 @@ Partial Class EMR_PrintPreview
                                 If Mark = "Y" Then
                                     flag = 1
                                 ElseIf Mark = "N" Then
-                                    flag_R = 1
-                                ElseIf Mark = "R" Then
                                     flag_N = 1
+                                ElseIf Mark = "R" Then
+                                    flag_R = 1
                                 End If
                             Next
-                            If flag = 1 And flag_R = 1 And flag_N = 1 Or flag = 1 And flag_R = 1 And flag_N = 0 Then
+                            If flag = 1 And flag_N = 1 And flag_R = 1 Or flag = 1 And flag_N = 1 And flag_R = 0 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partialy Approved/Pending/Rejected'> Partialy Approved </td>")
-                            ElseIf flag = 1 And flag_R = 0 And flag_N = 1 Or flag = 0 And flag_R = 0 And flag_N = 1 Then
+                            ElseIf flag = 1 And flag_N = 0 And flag_R = 1 Or flag = 0 And flag_N = 0 And flag_R = 1 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partially Approved&PartiallyRejected or fully Rejected'> Completed(R) </td>")
-                            ElseIf flag = 1 And flag_R = 0 And flag_N = 0 Then
+                            ElseIf flag = 1 And flag_N = 0 And flag_R = 0 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Fully Approved'> Completed(F) </td>")
-                            ElseIf flag = 0 And flag_R = 1 And flag_N = 1 Then
+                            ElseIf flag = 0 And flag_N = 1 And flag_R = 1 Then
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Partialy Pending/Rejected'> Partialy Rejected </td>")
                             Else
                                 objsb.AppendLine("<td style='width:10%;text-align:left;' title='Sent'> Sent </td>")
