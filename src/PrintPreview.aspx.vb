@@ -729,8 +729,8 @@ Partial Class EMR_PrintPreview
 
             spTitle.InnerText = "Cover Letter"
 
-            Dim strBatchtype As String = Request("custcode")
-            If strBatchtype <> "" Then
+            Dim strCustCode As String = Request("custcode")
+            If strCustCode <> "" Then
                 striptno = striptno.Replace("[PrintDate]", DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture))
 
                 strSb.AppendLine("<table class='TableData' cellspacing='0' cellpadding='4' style='width:100%;'>")
@@ -765,7 +765,7 @@ Partial Class EMR_PrintPreview
 
 
                 striptno = striptno.Replace("[Content3]", "")
-                dt_1 = objBLLInsurance.GetCust_PendingClaims(Session("HoCode"), strBatchtype, Nothing, Nothing, "", "", "", True, True, True, True, "BP", "", Request("BatchNo"), "")
+                dt_1 = objBLLInsurance.GetCust_PendingClaims(Session("HoCode"), strCustCode, Nothing, Nothing, "", "", "", True, True, True, True, "BP", "", Request("BatchNo"), "")
                 strMessage = dt_1.Compute("Sum(NETAMOUNT)", "").ToString
                 striptno = striptno.Replace("[Amount]", strMessage)
 
