@@ -446,7 +446,7 @@ Partial Class EMR_PrintPreview
     Private Sub loadReminderLetter()
 
         Dim dt_1 As New DataTable
-        Dim dt_patient As New DataTable
+        Dim dt_batch As New DataTable
         Dim striptno As String = ""
         Dim objBLLInsurance As New Domain.InsuranceBLL()
         Dim objDto As New FeedBackFormDto
@@ -477,30 +477,30 @@ Partial Class EMR_PrintPreview
 
             striptno = striptno.Replace("[Date]", DateTime.Now.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
 
-            dt_patient = objBLLInsurance.GetBatchDetails(CStr(currentDate), CStr(currentDate), "", "", "", "NoFilter", " AND INS_ECLAIMSUB.INN_SUBNO='" & Replace(BatchNo, "'", "''") & "' ", "")
+            dt_batch = objBLLInsurance.GetBatchDetails(CStr(currentDate), CStr(currentDate), "", "", "", "NoFilter", " AND INS_ECLAIMSUB.INN_SUBNO='" & Replace(BatchNo, "'", "''") & "' ", "")
             Dim strTPADetail As String = ""
 
-            If dt_patient.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
+            If dt_batch.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
 
-                If dt_patient.Rows(0)("TPA_ADD1").ToString.Trim.Length > 0 Then
-                    strTPADetail = strTPADetail & dt_patient.Rows(0)("TPA_ADD1").ToString
+                If dt_batch.Rows(0)("TPA_ADD1").ToString.Trim.Length > 0 Then
+                    strTPADetail = strTPADetail & dt_batch.Rows(0)("TPA_ADD1").ToString
                 End If
-                If dt_patient.Rows(0)("TPA_ADD3").ToString.Trim.Length > 0 Then
+                If dt_batch.Rows(0)("TPA_ADD3").ToString.Trim.Length > 0 Then
                     If strTPADetail = "" Then
-                        strTPADetail = strTPADetail & dt_patient.Rows(0)("TPA_ADD3").ToString
+                        strTPADetail = strTPADetail & dt_batch.Rows(0)("TPA_ADD3").ToString
                     Else
-                        strTPADetail = strTPADetail & "," & dt_patient.Rows(0)("TPA_ADD3").ToString
+                        strTPADetail = strTPADetail & "," & dt_batch.Rows(0)("TPA_ADD3").ToString
                     End If
                 End If
             Else
-                If dt_patient.Rows(0)("INC_ADD1").ToString.Trim.Length > 0 Then
-                    strTPADetail = strTPADetail & dt_patient.Rows(0)("INC_ADD1").ToString
+                If dt_batch.Rows(0)("INC_ADD1").ToString.Trim.Length > 0 Then
+                    strTPADetail = strTPADetail & dt_batch.Rows(0)("INC_ADD1").ToString
                 End If
-                If dt_patient.Rows(0)("INC_ADD2").ToString.Trim.Length > 0 Then
+                If dt_batch.Rows(0)("INC_ADD2").ToString.Trim.Length > 0 Then
                     If strTPADetail = "" Then
-                        strTPADetail = strTPADetail & dt_patient.Rows(0)("INC_ADD2").ToString
+                        strTPADetail = strTPADetail & dt_batch.Rows(0)("INC_ADD2").ToString
                     Else
-                        strTPADetail = strTPADetail & "," & dt_patient.Rows(0)("INC_ADD2").ToString
+                        strTPADetail = strTPADetail & "," & dt_batch.Rows(0)("INC_ADD2").ToString
                     End If
                 End If
             End If
@@ -512,15 +512,15 @@ Partial Class EMR_PrintPreview
                 striptno = striptno.Replace("[Fax]", " ")
                 striptno = striptno.Replace("[Email]", _HosEmail)
                 striptno = striptno.Replace("[Content2]", "If you need any information/clarification concerning enclosed bill ,please do not hesitate to ring or write to the undersigned Assuring you of our best and prompt services and co-operation at all times.Thanking you in anticipation of an early payment.<br><br>Yours Sincerely,<br><br>" & _HosName & "<br>" & _HosAddress & "<br>Phone : " & _HosPhoneNum & "<br>Email : " & _HosEmail & "")
-                If dt_patient.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
-                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[TPA]", StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
+                If dt_batch.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
+                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[TPA]", StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
 
                 Else
-                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Insurance]", StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
+                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Insurance]", StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
                 End If
             Else
 
@@ -633,7 +633,7 @@ Partial Class EMR_PrintPreview
     Private Sub loadCoverLetter()
 
         Dim dt_1 As New DataTable
-        Dim dt_patient As New DataTable
+        Dim dt_batch As New DataTable
         Dim striptno As String = ""
         Dim objBLLInsurance As New Domain.InsuranceBLL()
         Dim objDto As New FeedBackFormDto
@@ -669,30 +669,30 @@ Partial Class EMR_PrintPreview
 
             striptno = striptno.Replace("[Date]", DateTime.Now.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
 
-            dt_patient = objBLLInsurance.GetBatchDetails(CStr(currentDate), CStr(currentDate), "", "", "", "NoFilter", " AND INS_ECLAIMSUB.INN_SUBNO='" & Replace(BatchNo, "'", "''") & "' ", "")
+            dt_batch = objBLLInsurance.GetBatchDetails(CStr(currentDate), CStr(currentDate), "", "", "", "NoFilter", " AND INS_ECLAIMSUB.INN_SUBNO='" & Replace(BatchNo, "'", "''") & "' ", "")
             Dim strTPADetail As String = ""
 
-            If dt_patient.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
+            If dt_batch.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
 
-                If dt_patient.Rows(0)("TPA_ADD1").ToString.Trim.Length > 0 Then
-                    strTPADetail = strTPADetail & dt_patient.Rows(0)("TPA_ADD1").ToString
+                If dt_batch.Rows(0)("TPA_ADD1").ToString.Trim.Length > 0 Then
+                    strTPADetail = strTPADetail & dt_batch.Rows(0)("TPA_ADD1").ToString
                 End If
-                If dt_patient.Rows(0)("TPA_ADD3").ToString.Trim.Length > 0 Then
+                If dt_batch.Rows(0)("TPA_ADD3").ToString.Trim.Length > 0 Then
                     If strTPADetail = "" Then
-                        strTPADetail = strTPADetail & dt_patient.Rows(0)("TPA_ADD3").ToString
+                        strTPADetail = strTPADetail & dt_batch.Rows(0)("TPA_ADD3").ToString
                     Else
-                        strTPADetail = strTPADetail & "," & dt_patient.Rows(0)("TPA_ADD3").ToString
+                        strTPADetail = strTPADetail & "," & dt_batch.Rows(0)("TPA_ADD3").ToString
                     End If
                 End If
             Else
-                If dt_patient.Rows(0)("INC_ADD1").ToString.Trim.Length > 0 Then
-                    strTPADetail = strTPADetail & dt_patient.Rows(0)("INC_ADD1").ToString
+                If dt_batch.Rows(0)("INC_ADD1").ToString.Trim.Length > 0 Then
+                    strTPADetail = strTPADetail & dt_batch.Rows(0)("INC_ADD1").ToString
                 End If
-                If dt_patient.Rows(0)("INC_ADD2").ToString.Trim.Length > 0 Then
+                If dt_batch.Rows(0)("INC_ADD2").ToString.Trim.Length > 0 Then
                     If strTPADetail = "" Then
-                        strTPADetail = strTPADetail & dt_patient.Rows(0)("INC_ADD2").ToString
+                        strTPADetail = strTPADetail & dt_batch.Rows(0)("INC_ADD2").ToString
                     Else
-                        strTPADetail = strTPADetail & "," & dt_patient.Rows(0)("INC_ADD2").ToString
+                        strTPADetail = strTPADetail & "," & dt_batch.Rows(0)("INC_ADD2").ToString
                     End If
                 End If
             End If
@@ -704,21 +704,21 @@ Partial Class EMR_PrintPreview
                 striptno = striptno.Replace("[Fax]", " ")
                 striptno = striptno.Replace("[Email]", _HosEmail)
                 striptno = striptno.Replace("[Content2]", "If you need any information/clarification concerning enclosed bill ,please do not hesitate to ring or write to the undersigned Assuring you of our best and prompt services and co-operation at all times.Thanking you in anticipation of an early payment.<br><br>Yours Sincerely,<br><br>" & _HosName & "<br>" & _HosAddress & "<br>Phone : " & _HosPhoneNum & "<br>Email : " & _HosEmail & "")
-                If dt_patient.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
-                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[TPA]", StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_patient.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
-                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_patient.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
-                ElseIf dt_patient.Rows(0)("INC_DESC").ToString.Trim.Length > 0 Then
-                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Insurance]", StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
-                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_patient.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
-                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_patient.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
-                ElseIf dt_patient.Rows(0)("CUC_CUST").ToString.Trim.Length > 0 Then
-                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_patient.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase))
+                If dt_batch.Rows(0)("TPA_NAME").ToString.Trim.Length > 0 Then
+                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[TPA]", StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_batch.Rows(0)("TPA_NAME").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
+                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_batch.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
+                ElseIf dt_batch.Rows(0)("INC_DESC").ToString.Trim.Length > 0 Then
+                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Insurance]", StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase))
+                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_batch.Rows(0)("INC_DESC").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
+                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_batch.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
+                ElseIf dt_batch.Rows(0)("CUC_CUST").ToString.Trim.Length > 0 Then
+                    striptno = striptno.Replace("[Head]", "I.P.D Claim For Credit Bills : " & StrConv(dt_batch.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase))
                     striptno = striptno.Replace("[Insurance]", "")
-                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_patient.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
-                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_patient.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
+                    striptno = striptno.Replace("[Address]", " TO <br>CLAIM DEPARTMENT <br>" & StrConv(dt_batch.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "<br>" & StrConv(strTPADetail, VbStrConv.Uppercase) & "")
+                    striptno = striptno.Replace("[Customer]", " " & StrConv(dt_batch.Rows(0)("CUC_CUST").ToString, VbStrConv.Uppercase) & "")
                 End If
             Else
                 striptno = striptno.Replace("[Address]", "")
